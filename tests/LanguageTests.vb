@@ -17,7 +17,7 @@ Public Class LanguageTests
         WriteText(105)
 
         Assert.That(f.lblTotalProgress.Text, [Is].EqualTo("Gesamtfortschritt:"))
-        Assert.That(System.Text.Encoding.UTF8.GetString(de.ToArray()), Does.Contain("Suche abgeschlossen."))
+        Assert.That(System.Text.Encoding.UTF8.GetString(de.ToArray()), Does.Contain("Suchlauf abgeschlossen."))
         Assert.That(System.Text.Encoding.UTF8.GetString(en.ToArray()), Does.Contain("Scan complete."))
     End Sub
 
