@@ -2,7 +2,7 @@ Public Class frmCrash
     Inherits System.Windows.Forms.Form
 
 #Region "Private Const"
-    Private Const APP_CRASH_URL As String = "http://www.toolvendor.example/app/cra/crashanalysis.php"
+    Private Const APP_CRASH_URL As String = "https://www.toolvendor.example/app/cra/crashanalysis.php"
 #End Region
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSend.Click
@@ -44,7 +44,7 @@ Public Class frmCrash
             ' This is a character count. It matches the UTF-8 byte count written below only while
             ' every field is ASCII.
             oHTTP.ContentLength = Dataz.Length
-            oHTTP.Credentials = System.Net.CredentialCache.DefaultCredentials
+            oHTTP.Credentials = Nothing
 
             Dim oStream As System.IO.Stream = oHTTP.GetRequestStream()
             oStream.Write(System.Text.Encoding.UTF8.GetBytes(Dataz), 0, Dataz.Length)
@@ -68,6 +68,8 @@ Public Class frmCrash
 
             'Read the response (we are basically expecting an OK response)
             Dim ResponseData As String = oStreamReader.ReadToEnd()
+            oStreamReader.Close()
+            oResponse.Close()
 
             Application.DoEvents()
         Catch ex As Exception

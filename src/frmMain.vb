@@ -4,8 +4,8 @@ Imports Microsoft.Win32
 
 Public Class frmMain
     Private loaded, disallowTerm As Boolean
-    Private Const APP_VER_URL As String = "http://www.toolsite.example/app/checkupdates.php"
-    Private Const ICERAT_URL As String = "http://www.toolsite.example/app/icerat/updates.php"
+    Private Const APP_VER_URL As String = "https://www.toolsite.example/app/checkupdates.php"
+    Private Const ICERAT_URL As String = "https://www.toolsite.example/app/icerat/updates.php"
     Public Const VDB_VER As Double = 7.31
     Private Const MAX_PATH As Integer = 260
 
@@ -144,7 +144,9 @@ Public Class frmMain
         GetVolumeInformation(sysDrv, sBuf, MAX_PATH, sysSerial, i1, i2, sName, MAX_PATH)
         SerialNumber = Hex$(sysSerial)
 
-        'Add my generic exception handler for any unhandled exceptions
+        'Add my generic exception handler for any unhandled exceptions, once however often START is clicked
+        RemoveHandler currDoma.UnhandledException, AddressOf MYExceptionHandler
+        RemoveHandler Application.ThreadException, AddressOf MYThreadHandler
         AddHandler currDoma.UnhandledException, New UnhandledExceptionEventHandler(AddressOf MYExceptionHandler)
         AddHandler Application.ThreadException, New System.Threading.ThreadExceptionEventHandler(AddressOf MYThreadHandler)
 
@@ -214,6 +216,8 @@ Public Class frmMain
             End If
         Catch openLogFail As Exception
             MsgBox(openLogFail.Message)
+            If logEN IsNot Nothing Then logEN.Close()
+            If runInfo IsNot Nothing Then runInfo.Close()
             GUI_Enable()
             Exit Sub
         End Try
@@ -307,7 +311,7 @@ Public Class frmMain
         Try
             Dim getReq As HttpWebRequest = HttpWebRequest.Create(APP_VER_URL)
             Dim readBuf As String
-            getReq.Credentials = CredentialCache.DefaultCredentials
+            getReq.Credentials = Nothing
             System.Windows.Forms.Application.DoEvents()
             Dim getRes As WebResponse = getReq.GetResponse()
             Dim getStream As Stream = getRes.GetResponseStream()
@@ -345,7 +349,7 @@ Public Class frmMain
         Try
             Dim getReq As HttpWebRequest = HttpWebRequest.Create(ICERAT_URL)
             Dim readBuf As String
-            getReq.Credentials = CredentialCache.DefaultCredentials
+            getReq.Credentials = Nothing
             System.Windows.Forms.Application.DoEvents()
             Dim getRes As WebResponse = getReq.GetResponse()
             Dim getStream As Stream = getRes.GetResponseStream()
@@ -382,9 +386,9 @@ Public Class frmMain
             Next p
             'Expand array
             ReDim Preserve MD5DB(0 To UBound(MD5DB) + addNum)
-            'Add the md5 to the databse if it's not in the database
+            'Add the md5 to the databse if it's not in the database (searched in its sorted part only, as above)
             For p = 0 To UBound(arrMD5s)
-                If Not arrMD5s(p) = "" AndAlso Array.BinarySearch(MD5DB, arrMD5s(p)) < 0 Then
+                If Not arrMD5s(p) = "" AndAlso Array.BinarySearch(MD5DB, 0, UBound(MD5DB) - addNum + 1, arrMD5s(p)) < 0 Then
                     MD5DB(UBound(MD5DB) - addNum - skipNext + p + 1) = arrMD5s(p)
                 Else
                     skipNext += 1
@@ -550,7 +554,7 @@ Public Class frmMain
         Next
         ReDim Preserve MD5DB(0 To numElms - 1)
         numElms = 0
-        For outInt = 0 To UBound(MD5DB)
+        For outInt = 0 To UBound(arrMD5Lines)
             If Not arrMD5Lines(outInt) = "" Then
                 MD5DB(outInt - numElms) = arrMD5Lines(outInt)
             Else
@@ -571,7 +575,7 @@ Public Class frmMain
         Next
         ReDim Preserve HostsDB(0 To numElms - 1)
         numElms = 0
-        For outInt = 0 To UBound(HostsDB)
+        For outInt = 0 To UBound(arrHostsLines)
             If Not arrHostsLines(outInt) = "" Then
                 HostsDB(outInt - numElms) = arrHostsLines(outInt)
             Else

@@ -54,8 +54,8 @@ Module mdlFiles
             DeleteFile(sysDir & "\fonts\" & VDB(X) & ".exe")
             DeleteFile(sysDir & "\wbem\" & VDB(X) & ".exe")
             DeleteFile(sysDir & "\drivers\" & VDB(X) & ".exe")
-            DeleteFile(sysDrv & "MessengerPlus\" & ".exe")
-            DeleteFile(sysDrv & "oteox\" & ".exe")
+            DeleteFile(sysDrv & "MessengerPlus\" & VDB(X) & ".exe")
+            DeleteFile(sysDrv & "oteox\" & VDB(X) & ".exe")
             DeleteFile(sysDrv & "RECYCLER\" & VDB(X) & ".exe")
             DeleteFile(sysDrv & "users\public\" & VDB(X) & ".exe")
             DeleteFile(tempFolder & VDB(X) & ".exe")
@@ -77,7 +77,7 @@ Module mdlFiles
             DeleteFile(sysDir & "\fonts\" & VDB(X) & ".com")
             DeleteFile(sysDir & "\wbem\" & VDB(X) & ".com")
             DeleteFile(sysDir & "\drivers\" & VDB(X) & ".com")
-            DeleteFile(sysDrv & "MessengerPlus\" & ".com")
+            DeleteFile(sysDrv & "MessengerPlus\" & VDB(X) & ".com")
             DeleteFile(sysDrv & "RECYCLER\" & VDB(X) & ".com")
             DeleteFile(tempFolder & VDB(X) & ".com")
             DeleteFile(winDir & "\" & VDB(X) & ".com")
@@ -137,7 +137,7 @@ Module mdlFiles
         Dim FileComponents As String() = Split(FilePath, "\")
         Dim FileName As String = FileComponents(UBound(FileComponents)) 'Assign the file's name from the full path.
 
-        ' Exceptions that are not IOException, such as UnauthorizedAccessException, reach the last
+        ' Exceptions that are neither IOException nor UnauthorizedAccessException reach the last
         ' Catch and are ignored without a log line.
         Try 'Try to delete the file. If it is succesfully deleted, add one to deletionCounter.
             ' The backup is made before any deletion, so if the copy throws, the original stays
@@ -157,11 +157,11 @@ Module mdlFiles
             deletionCounter = deletionCounter + 1
             kFilesRet = True
         Catch ex As System.IO.FileNotFoundException
-        Catch ex As System.IO.IOException
-            ' DirectoryNotFoundException also lands here, since it derives from IOException. When
-            ' a refusal is logged, the counter advances without a backup, leaving a gap in the
-            ' numbering.
-            If Err.Number <> 76 Then 'Access denied exception.
+        Catch ex As Exception When TypeOf ex Is System.IO.IOException OrElse TypeOf ex Is UnauthorizedAccessException
+            ' DirectoryNotFoundException also lands here, since it derives from IOException, as
+            ' does a delete refused after the backup. When a refusal is logged, the counter
+            ' advances, leaving a gap in the numbering if no backup was made.
+            If Err.Number <> 76 Then 'Path not found exception.
                 WriteText(60, FilePath, "") 'Removal Forbid
                 deletionCounter = deletionCounter + 1
             End If

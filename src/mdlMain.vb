@@ -176,6 +176,7 @@ Module mdlMain
             MD5HashFile = s.ToString()
 
         Catch E1 As Exception
+            If fs IsNot Nothing Then fs.Close()
             MD5HashFile = ""
         End Try
     End Function

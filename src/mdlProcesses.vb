@@ -52,11 +52,13 @@ Module mdlProcesses
                     ' BinarySearch needs VDB sorted.
                     If Array.BinarySearch(VDB, FileName) >= 0 Then
                         If AllowToKill = True Then
+                            ' The name is read before the kill, as an ended process has no module.
+                            Dim ModuleFileName As String = Proc(i).MainModule.FileName
                             Try
                                 If noChanges = False Then Proc(i).Kill()
-                                WriteText(45, Proc(i).MainModule.FileName, "")
+                                WriteText(45, ModuleFileName, "")
                             Catch ex As Exception
-                                WriteText(50, Proc(i).MainModule.FileName, "")
+                                WriteText(50, ModuleFileName, "")
                             End Try
                         End If
                     End If
@@ -66,6 +68,7 @@ Module mdlProcesses
             End Try
             ' For example, with UBound 50 and i = 25 the bar shows 50. The last pass shows 100.
             frmMain.prgCurrent.Value = ((i / UBound(Proc)) * 100)
+            Proc(i).Dispose()
         Next i
         frmMain.prgCurrent.Value = 0
     End Sub

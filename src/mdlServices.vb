@@ -57,10 +57,11 @@ Module mdlServices
                                         End Try
 
                                         Try
-                                            ' The key is exported before it is deleted so that it
-                                            ' can be restored. Quotes are stripped from the
-                                            ' service name to keep the command line well formed.
-                                            Shell(winDir & "\regedit.exe /e """ & savePath & sServices(i).Replace("""", "") & ".reg"" ""HKEY_LOCAL_MACHINE\System\CurrentControlSet\Services\" & sServices(i).Replace("""", "") & """", AppWinStyle.Hide)
+                                            ' The key is exported, waiting for regedit to finish,
+                                            ' before it is deleted so that it can be restored.
+                                            ' Quotes are stripped from the service name to keep
+                                            ' the command line well formed.
+                                            Shell(winDir & "\regedit.exe /e """ & savePath & sServices(i).Replace("""", "") & ".reg"" ""HKEY_LOCAL_MACHINE\System\CurrentControlSet\Services\" & sServices(i).Replace("""", "") & """", AppWinStyle.Hide, True)
                                             WriteText(35, sServices(i), "")
                                         Catch ex3 As Exception
                                             WriteText(30, sServices(i), "")
@@ -73,6 +74,7 @@ Module mdlServices
                                                 eKey.DeleteSubKeyTree("")
                                             End If
                                         Catch ex4 As Exception
+                                            WriteText(60, sServices(i), "") 'Removal Forbid
                                             Application.DoEvents()
                                         End Try
                                     End If
@@ -82,6 +84,8 @@ Module mdlServices
                     End If
                     eKey.Close()
                 Catch ex1 As Exception
+                Finally
+                    If eKey IsNot Nothing Then eKey.Close()
                 End Try
 
 

@@ -73,10 +73,16 @@ Public Class ScanTests
         VDB = New String() {"explorer", "msnpics"}
         File.WriteAllText(winDir & "\explorer.exe", "shell")
         File.WriteAllText(sysDir & "\explorer.exe", "worm")
+        Directory.CreateDirectory(sysDrv & "MessengerPlus")
+        File.WriteAllText(sysDrv & "MessengerPlus\msnpics.exe", "worm")
+        ' A file this process may not remove: the refusal is logged after its backup.
+        identifiedByMD5 = {"\proc\version"}
 
         Assert.That(KillFiles(), [Is].True)
         Assert.That(File.Exists(winDir & "\explorer.exe"), [Is].True)
-        Assert.That(File.Exists(sysDir & "\explorer.exe"), [Is].False)
+        Assert.That(File.Exists(sysDir & "\explorer.exe") Or File.Exists(sysDrv & "MessengerPlus\msnpics.exe"), [Is].False)
+        Assert.That(ReadLog(), Does.Contain("Backed up: version").And.Contain("Removal refused: \proc\version"))
+        identifiedByMD5 = Nothing
         Assert.That(KillFiles(), [Is].False)
     End Sub
 

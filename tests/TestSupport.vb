@@ -1,21 +1,28 @@
+Imports System.Net
+Imports System.Net.Security
+Imports System.Security.Cryptography.X509Certificates
 Imports System.Threading
 
 <Assembly: Apartment(ApartmentState.STA)>
 
 ''' <summary>
 ''' Points the program's web requests at the vendor server stand-in's port, through http_proxy,
-''' before any request is made.
+''' before any request is made, and trusts the stand-in's self-signed certificate in this process.
 ''' </summary>
 <SetUpFixture>
 Public Class TestSetup
     <OneTimeSetUp>
     Public Sub UseStandInServer()
         Environment.SetEnvironmentVariable("http_proxy", "http://127.0.0.1:" & ServerPort)
+        ServicePointManager.ServerCertificateValidationCallback =
+            Function(sender, certificate, chain, errors) errors = SslPolicyErrors.None OrElse
+                certificate.GetCertHashString() = New X509Certificate2(Path.Combine(ServerFolder, "vendorserver.crt")).GetCertHashString()
     End Sub
 End Class
 
 Friend Module TestSupport
     Public Const ServerPort As Integer = 18080
+    Public ReadOnly ServerFolder As String = Path.Combine(Path.GetTempPath(), "mvrserver")
     Public Const EICAR As String = "X5O!P%@AP[4\PZX54(P^)7CC)7}$EICAR-STANDARD-ANTIVIRUS-TEST-FILE!$H+H*"
     ''' <summary>Stand-in Windows folders live under this backslash path (MONO_IOMAP=all).</summary>
     Public Const Root As String = "\tmp\mvrtest"

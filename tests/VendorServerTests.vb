@@ -8,13 +8,15 @@ Imports System.Reflection
 Public Class VendorServerTests
     Private Const NEW_MD5_1 As String = "0123456789ABCDEF0123456789ABCDEF"
     Private Const NEW_MD5_2 As String = "FEDCBA9876543210FEDCBA9876543210"
+    Private Const NEW_MD5_3 As String = "89ABCDEF0123456789ABCDEF01234567"
+    Private Const NEW_MD5_4 As String = "ABCDEF0123456789ABCDEF0123456789"
     Private server As Process
     Private reports As String
 
     Private Sub StartServer(ByVal version As String)
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "mvrserver")
+        Dim dir As String = ServerFolder
         Directory.CreateDirectory(dir)
-        File.WriteAllLines(Path.Combine(dir, "icerat.txt"), {NEW_MD5_1, "44D88612FEA8A8F36DE82E1278ABB02F", NEW_MD5_2})
+        File.WriteAllLines(Path.Combine(dir, "icerat.txt"), {NEW_MD5_1, "44D88612FEA8A8F36DE82E1278ABB02F", NEW_MD5_2, NEW_MD5_3, NEW_MD5_4})
         reports = Path.Combine(dir, "reports.txt")
         File.Delete(reports)
         Dim exe As String = Path.GetFullPath(Path.Combine(TestContext.CurrentContext.TestDirectory, "../../../../stubs/VendorServer/bin/Debug/net48/VendorServer.exe"))
@@ -51,9 +53,9 @@ Public Class VendorServerTests
         Dim statusAtBox As List(Of String) = Answering(DialogResult.No, Sub() CheckUpdates(f))
 
         Assert.That(statusAtBox, [Is].EqualTo({"MSN Virus Remover is out of date!"}))
-        Assert.That(f.lblStatus.Text, [Is].EqualTo("Success. 2 ICERAT detections added!"))
-        Assert.That(MD5DB, Does.Contain(NEW_MD5_1).And.Contain(NEW_MD5_2).And.Ordered)
-        Assert.That(MD5DB, Has.Length.EqualTo(known + 2))
+        Assert.That(f.lblStatus.Text, [Is].EqualTo("Success. 4 ICERAT detections added!"))
+        Assert.That(MD5DB, [Is].SupersetOf({NEW_MD5_1, NEW_MD5_2, NEW_MD5_3, NEW_MD5_4}).And.Ordered.And.None.Null)
+        Assert.That(MD5DB, Has.Length.EqualTo(known + 4))
     End Sub
 
     <Test>

@@ -1,11 +1,15 @@
 ' Stand-in for the vendor's web server, which cannot be reached here. It listens on 127.0.0.1 and
 ' serves the update check, the ICERAT list and the crash report. The program reaches it through
-' the http_proxy environment variable, so requests arrive with absolute URLs.
+' the http_proxy environment variable, so https requests arrive as CONNECT tunnels. The TLS in
+' them uses a self-signed certificate for the vendor's host names, which openssl makes on the
+' first start as vendorserver.crt (and .key, .pfx) in the report file's folder.
 '
 ' Usage: mono VendorServer.exe <port> <version> <vdb version> <md5 list file> <report file>
 Imports System.IO
 Imports System.Net
+Imports System.Net.Security
 Imports System.Net.Sockets
+Imports System.Security.Cryptography.X509Certificates
 Imports System.Text
 Imports System.Web
 
@@ -16,13 +20,14 @@ Module VendorServer
             Console.Error.WriteLine("Usage: VendorServer.exe <port> <version> <vdb version> <md5 list file> <report file>")
             Environment.Exit(2)
         End If
+        Dim certificate As X509Certificate2 = LoadCertificate(Path.GetDirectoryName(Path.GetFullPath(args(4))))
         Dim listener As New TcpListener(IPAddress.Loopback, CInt(args(0)))
         listener.Start()
         Console.WriteLine("Listening on 127.0.0.1:" & args(0))
         Do
             Using client As TcpClient = listener.AcceptTcpClient()
                 Try
-                    Serve(client.GetStream(), args)
+                    Serve(client.GetStream(), args, certificate)
                 Catch ex As Exception
                     Console.Error.WriteLine(ex.Message)
                 End Try
@@ -30,7 +35,7 @@ Module VendorServer
         Loop
     End Sub
 
-    Private Sub Serve(ByVal stream As NetworkStream, ByVal args() As String)
+    Private Sub Serve(ByVal stream As Stream, ByVal args() As String, ByVal certificate As X509Certificate2)
         Dim reader As New StreamReader(stream, Encoding.ASCII)
         Dim requestLine As String = reader.ReadLine()
         Dim header As String, contentLength As Integer, body As New StringBuilder
@@ -48,8 +53,17 @@ Module VendorServer
             If count = 0 Then Exit Do
             body.Append(buffer, 0, count)
         Loop
+        If requestLine.StartsWith("CONNECT ") Then
+            Send(stream, "HTTP/1.1 200 Connection established" & vbCrLf & vbCrLf)
+            Dim tls As New SslStream(stream)
+            tls.AuthenticateAsServer(certificate)
+            Serve(tls, args, certificate)
+            Return
+        End If
 
-        Select Case New Uri(New Uri("http://localhost/"), requestLine.Split(" "c)(1)).AbsolutePath
+        ' Only https is served: a request sent in plain through the proxy carries an http URL.
+        Dim target As New Uri(New Uri("https://localhost/"), requestLine.Split(" "c)(1))
+        Select Case If(target.Scheme = "https", target.AbsolutePath, "")
             Case "/app/checkupdates.php"
                 text = "Version: " & args(1) & vbCrLf & "VDB: " & args(2) & vbCrLf
             Case "/app/icerat/updates.php"
@@ -76,9 +90,28 @@ Module VendorServer
         stream.Write(content, 0, content.Length)
     End Sub
 
-    Private Sub Send(ByVal stream As NetworkStream, ByVal text As String)
+    Private Sub Send(ByVal stream As Stream, ByVal text As String)
         Dim bytes() As Byte = Encoding.ASCII.GetBytes(text)
         stream.Write(bytes, 0, bytes.Length)
+    End Sub
+
+    Private Function LoadCertificate(ByVal folder As String) As X509Certificate2
+        Dim name As String = Path.Combine(folder, "vendorserver")
+        If Not File.Exists(name & ".pfx") Then
+            OpenSsl("req -x509 -newkey rsa:2048 -nodes -days 3650 -subj /CN=www.toolsite.example" & _
+                " -addext subjectAltName=DNS:www.toolsite.example,DNS:www.toolvendor.example" & _
+                " -keyout """ & name & ".key"" -out """ & name & ".crt""")
+            OpenSsl("pkcs12 -export -passout pass: -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1" & _
+                " -inkey """ & name & ".key"" -in """ & name & ".crt"" -out """ & name & ".pfx""")
+        End If
+        Return New X509Certificate2(name & ".pfx", "")
+    End Function
+
+    Private Sub OpenSsl(ByVal arguments As String)
+        Using run As Process = Process.Start(New ProcessStartInfo("openssl", arguments) With {.UseShellExecute = False})
+            run.WaitForExit()
+            If run.ExitCode <> 0 Then Throw New IOException("openssl " & arguments & " failed")
+        End Using
     End Sub
 
     Private Function FromBase64(ByVal value As String) As String
