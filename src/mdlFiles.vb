@@ -140,8 +140,8 @@ Module mdlFiles
         ' Exceptions that are neither IOException nor UnauthorizedAccessException reach the last
         ' Catch and are ignored without a log line.
         Try 'Try to delete the file. If it is succesfully deleted, add one to deletionCounter.
-            ' The backup is made before any deletion, so if the copy throws, the original stays
-            ' and the counter does not advance. Counter 3 and "foo.exe" give "3 - foo.exe.back" in
+            ' The backup is made before any deletion, so if the copy throws, the original stays;
+            ' only a logged refusal advances the counter. Counter 3 and "foo.exe" give "3 - foo.exe.back" in
             ' savePath. Copy does not overwrite, and the rising counter keeps names distinct
             ' within one run.
             File.Copy(FilePath, savePath & deletionCounter & " - " & FileName & ".back") 'Back-up file deleted.
