@@ -31,7 +31,7 @@ Public Class frmCrash
         'Post the data
         Dim Dataz As String = "Email=" & Email _
                   & "&VID=" & SerialNumber _
-                  & "&Ver=" & VersionNumber & " " & 7.31 _
+                  & "&Ver=" & VersionNumber & " " & frmMain.VDB_VER _
                   & "&EPos=" & currExecPos _
                   & "&Data=" & System.Web.HttpUtility.UrlEncode(Convert.ToBase64String(System.Text.Encoding.UTF8.GetBytes(Replace(reportData, ControlChars.CrLf, "<br>")))) 'Encode with UTF8 base64
         ' Any network or server failure is swallowed, so the dialog always closes.
