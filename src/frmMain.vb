@@ -22,13 +22,13 @@ Public Class frmMain
     Private Sub GUI_Disable()
         disallowTerm = True
         tmrColourShift.Enabled = False
-        cmdStart.FlatAppearance.BorderColor = System.Drawing.Color.FromArgb(CType(172, Byte), CType(168, Byte), CType(153, Byte))
-        cmdStart.ForeColor = System.Drawing.Color.FromArgb(CType(172, Byte), CType(168, Byte), CType(153, Byte))
-        cmdStart.BackColor = System.Drawing.Color.FromArgb(CType(172, Byte), CType(168, Byte), CType(153, Byte))
+        cmdStart.FlatAppearance.BorderColor = System.Drawing.Color.FromArgb(172, 168, 153)
+        cmdStart.ForeColor = System.Drawing.Color.FromArgb(172, 168, 153)
+        cmdStart.BackColor = System.Drawing.Color.FromArgb(172, 168, 153)
         cmdStart.Enabled = False
-        cmdClose.FlatAppearance.BorderColor = System.Drawing.Color.FromArgb(CType(172, Byte), CType(168, Byte), CType(153, Byte))
-        cmdClose.ForeColor = System.Drawing.Color.FromArgb(CType(172, Byte), CType(168, Byte), CType(153, Byte))
-        cmdClose.BackColor = System.Drawing.Color.FromArgb(CType(172, Byte), CType(168, Byte), CType(153, Byte))
+        cmdClose.FlatAppearance.BorderColor = System.Drawing.Color.FromArgb(172, 168, 153)
+        cmdClose.ForeColor = System.Drawing.Color.FromArgb(172, 168, 153)
+        cmdClose.BackColor = System.Drawing.Color.FromArgb(172, 168, 153)
         cmdClose.Enabled = False
         cmbLanguages.Enabled = False
         chckNoChanges.Enabled = False
@@ -37,7 +37,7 @@ Public Class frmMain
     Private Sub GUI_Enable()
         disallowTerm = False
         cmdStart.FlatAppearance.BorderColor = System.Drawing.Color.White
-        cmdStart.ForeColor = System.Drawing.Color.FromArgb(CType(65, Byte), CType(173, Byte), CType(7, Byte))
+        cmdStart.ForeColor = System.Drawing.Color.FromArgb(65, 173, 7)
         cmdStart.BackColor = System.Drawing.Color.Black
         cmdStart.Enabled = True
         tmrColourShift.Enabled = True
@@ -115,7 +115,7 @@ Public Class frmMain
 
     Private Sub cmdStart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdStart.Click
         Dim dlgSaveLoc As New FolderBrowserDialog()
-        Dim currDoma As System.AppDomain = System.AppDomain.CurrentDomain
+        Dim currDomain As System.AppDomain = System.AppDomain.CurrentDomain
         Dim utfConvert As New System.Text.UTF8Encoding
         Dim appVer As Double
         Dim sysSerial As Long
@@ -145,9 +145,9 @@ Public Class frmMain
         SerialNumber = Hex$(sysSerial)
 
         'Add my generic exception handler for any unhandled exceptions, once however often START is clicked
-        RemoveHandler currDoma.UnhandledException, AddressOf MYExceptionHandler
+        RemoveHandler currDomain.UnhandledException, AddressOf MYExceptionHandler
         RemoveHandler Application.ThreadException, AddressOf MYThreadHandler
-        AddHandler currDoma.UnhandledException, New UnhandledExceptionEventHandler(AddressOf MYExceptionHandler)
+        AddHandler currDomain.UnhandledException, New UnhandledExceptionEventHandler(AddressOf MYExceptionHandler)
         AddHandler Application.ThreadException, New System.Threading.ThreadExceptionEventHandler(AddressOf MYThreadHandler)
 
         'Create stream for crash notifications
@@ -171,7 +171,7 @@ Public Class frmMain
 
         'Create a logfile name
         logDate = Date.Today.Year & "_" & Date.Today.Month & "_" & Date.Today.Day & " " & DateTime.Now.Hour & "_" & DateTime.Now.Minute & "_" & DateTime.Now.Second
-        'Create dialog to prompt for a save path to runInfo the log file
+        'Create dialog to prompt for a save path for the log files
         With dlgSaveLoc
             .Description = GetLangText(5)
             .ShowDialog()
@@ -304,7 +304,7 @@ Public Class frmMain
     Private Sub CheckUpdates()
         'App version tests
         Dim rVer, vdbVer As String
-        Dim execPos1, execPos2 As Integer
+        Dim startPos, endPos As Integer
         lblStatus.Text = "Checking for a newer version..."
         Dim appVer As Double
 
@@ -324,12 +324,12 @@ Public Class frmMain
             verList.Close()
             getStream.Close()
             'Get version numbers
-            execPos1 = readBuf.IndexOf("Version: ") + Len("Version: ")
-            execPos2 = readBuf.IndexOf(vbNewLine, execPos1)
-            rVer = readBuf.Substring(execPos1, execPos2 - execPos1)
-            execPos1 = readBuf.IndexOf("VDB: ") + Len("VDB: ")
-            execPos2 = readBuf.IndexOf(vbNewLine, execPos1)
-            vdbVer = readBuf.Substring(execPos1, execPos2 - execPos1)
+            startPos = readBuf.IndexOf("Version: ") + Len("Version: ")
+            endPos = readBuf.IndexOf(vbNewLine, startPos)
+            rVer = readBuf.Substring(startPos, endPos - startPos)
+            startPos = readBuf.IndexOf("VDB: ") + Len("VDB: ")
+            endPos = readBuf.IndexOf(vbNewLine, startPos)
+            vdbVer = readBuf.Substring(startPos, endPos - startPos)
             'Get versions as numbers
             appVer = Val(Application.ProductVersion)
             If appVer < Val(rVer) Or VDB_VER < Val(vdbVer) Then
@@ -361,12 +361,12 @@ Public Class frmMain
             'Close streams
             iceratList.Close()
             getStream.Close()
-            execPos1 = 0
-            execPos2 = readBuf.IndexOf(vbCr & vbCrLf, 1) - 1
-            If execPos2 > 0 Then
-                readBuf = readBuf.Substring(execPos1, execPos2)
+            startPos = 0
+            endPos = readBuf.IndexOf(vbCr & vbCrLf, 1) - 1
+            If endPos > 0 Then
+                readBuf = readBuf.Substring(startPos, endPos)
             End If
-            If readBuf.Length = 0 Or execPos2 <= 0 Then
+            If readBuf.Length = 0 Or endPos <= 0 Then
                 lblStatus.Text = "Success. No ICERAT detections available."
                 Exit Sub
             End If
@@ -403,9 +403,9 @@ Public Class frmMain
     End Sub
 
     Private Sub cmdAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAbout.Click
-        cmdAbout.FlatAppearance.BorderColor = System.Drawing.Color.FromArgb(CType(172, Byte), CType(168, Byte), CType(153, Byte))
-        cmdAbout.BackColor = System.Drawing.Color.FromArgb(CType(172, Byte), CType(168, Byte), CType(153, Byte))
-        cmdAbout.ForeColor = System.Drawing.Color.FromArgb(CType(172, Byte), CType(168, Byte), CType(153, Byte))
+        cmdAbout.FlatAppearance.BorderColor = System.Drawing.Color.FromArgb(172, 168, 153)
+        cmdAbout.BackColor = System.Drawing.Color.FromArgb(172, 168, 153)
+        cmdAbout.ForeColor = System.Drawing.Color.FromArgb(172, 168, 153)
         cmdAbout.Enabled = False
         frmAbout.Show(Me)
     End Sub
