@@ -146,7 +146,7 @@ Module mdlFiles
             ' within one run.
             File.Copy(FilePath, savePath & deletionCounter & " - " & FileName & ".back") 'Back-up file deleted.
             File.SetAttributes(savePath & deletionCounter & " - " & FileName & ".back", FileAttributes.Normal)
-            WriteText(35, FileName, CStr(deletionCounter)) 'Removed File
+            WriteText(35, FileName, CStr(deletionCounter)) 'Backed-up file
             ' With noChanges set, the file is backed up, logged and counted, but left in place.
             If noChanges = False Then
                 ' Clearing the attributes first lets Delete remove read-only files.

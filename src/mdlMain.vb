@@ -8,9 +8,6 @@ Imports System.Text
 Imports System.IO
 
 Module mdlMain
-    ''' <summary>
-    ''' Public Declare Function GetVolumeInformation Lib "kernel32" Alias _
-    ''' </summary>
     Public VDB() As String, MD5DB() As String, HostsDB() As String
     Public noChanges As Boolean
     Public runInfo As FileStream, runPtr As Integer
